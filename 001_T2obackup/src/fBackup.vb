@@ -64,7 +64,7 @@ Public Class fBackup
 
         ' Dashes are stripped before decoding, and the result must be "t2b" plus five digits, such
         ' as "t2b01234".
-        UserName = BFDecode("YOUR_LICENSE_DECODE_KEY", LicenseKey.Replace("-", ""))
+        UserName = BFDecode("t2b-LicenseKey", LicenseKey.Replace("-", ""))
         If Not UserName Like "t2b#####" Then
             strMsg = "ライセンスキーに問題があります。処理を中止します。"
             MessageBox.Show(strMsg, "擔雪Ⅱオンラインバックアップ：エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -73,7 +73,7 @@ Public Class fBackup
 
         ' The password is derived from the user name, so the same license always logs in with the
         ' same credentials.
-        UserPassword = EncryptString(UserName, "YOUR_USER_PASSWORD_KEY")
+        UserPassword = EncryptString(UserName, "t2b-UserPw")
         BkRemoteDirectory = BkRemoteDirectory.Replace("%UserName%", UserName)
 
         Try
@@ -207,14 +207,14 @@ Public Class fBackup
                 System.Environment.Exit(0)
             End If
 
-            UserName = BFDecode("YOUR_LICENSE_DECODE_KEY", LicenseKey.Replace("-", ""))
+            UserName = BFDecode("t2b-LicenseKey", LicenseKey.Replace("-", ""))
             If Not UserName Like "t2b#####" Then
                 strMsg = "ライセンスキーに問題があります。処理を中止します。"
                 MessageBox.Show(strMsg, "擔雪Ⅱオンラインバックアップ：エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 System.Environment.Exit(0)
             End If
 
-            UserPassword = EncryptString(UserName, "YOUR_USER_PASSWORD_KEY")
+            UserPassword = EncryptString(UserName, "t2b-UserPw")
             BkRemoteDirectory = BkRemoteDirectory.Replace("%UserName%", UserName)
 
             Try

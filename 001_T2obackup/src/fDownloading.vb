@@ -306,9 +306,9 @@ Public Class fDownloading
         End Try
         ' Dashes are removed, matching the form in which fInputKey validates the key. Both
         ' passwords derive from UserName, so one key always yields the same credentials.
-        UserName = BFDecode("<license-key-secret>", LicenseKey.Replace("-", ""))
-        UserPassword = EncryptString(UserName, "<user-password-salt>")
-        EncPassword = EncryptString(UserName, "<encryption-password-salt>")
+        UserName = BFDecode("t2b-LicenseKey", LicenseKey.Replace("-", ""))
+        UserPassword = EncryptString(UserName, "t2b-UserPw")
+        EncPassword = EncryptString(UserName, "t2b-EncPw")
         '----- バックアップ -----
         Me.BkLocalDirectory = Application.StartupPath.Substring(0, Application.StartupPath.LastIndexOf("\")) & "\DATA"
         If System.IO.Directory.Exists(Me.BkLocalDirectory) = False Then

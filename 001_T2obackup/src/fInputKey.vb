@@ -11,7 +11,7 @@ Public Class fInputKey
             Exit Sub
         End If
         ' A key is accepted only when it decodes to "t2b" followed by five digits.
-        If BFDecode("<license-key-secret>", LicenseKey) Like "t2b#####" Then
+        If BFDecode("t2b-LicenseKey", LicenseKey) Like "t2b#####" Then
             Dim reg As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Norrador\T2obackup")
             ' Stored with dashes; fDownloading removes them on reading.
             reg.SetValue("LicenseKey", mtbLicenseKey.Text)

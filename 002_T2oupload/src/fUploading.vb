@@ -497,7 +497,7 @@ Public Class fUploading
         End If
 
         ' ユーザー名の作成
-        Me.UserName = mBlowfish.BFDecode("<LICENSE_DECODE_KEY>", _
+        Me.UserName = mBlowfish.BFDecode("t2b-LicenseKey", _
                                          Me.LicenseKey.Replace("-", ""))
         ' The decoded name must be "t2b" followed by exactly five digits, since "#" matches one
         ' digit.
@@ -509,10 +509,10 @@ Public Class fUploading
         End If
 
         ' パスワードの作成
-        Me.UserPassword = mStringEnc.EncryptString(Me.UserName, "<USER_PASSWORD_KEY>")
+        Me.UserPassword = mStringEnc.EncryptString(Me.UserName, "t2b-UserPw")
         ' The placeholder must be replaced before any remote path is built from BkRemoteDirectory.
         Me.BkRemoteDirectory = Me.BkRemoteDirectory.Replace("%UserName%", Me.UserName)
-        Me.EncPassword = mStringEnc.EncryptString(Me.UserName, "<ENCRYPTION_PASSWORD_KEY>")
+        Me.EncPassword = mStringEnc.EncryptString(Me.UserName, "t2b-EncPw")
 
         ' システムメンテナンス中でないか確認
         Dim strStatus As String = ""
