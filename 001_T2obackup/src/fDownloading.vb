@@ -71,9 +71,9 @@ Public Class fDownloading
     Private Function IsInsideDirectory(ByVal baseDir As String, ByVal relativeName As String) As Boolean
         '---------- 展開先がベースディレクトリ内に収まるかを判定 ----------
         Try
-            ' The trailing backslash keeps a sibling such as "C:\T\DATA2" from passing as inside
+            ' The trailing separator keeps a sibling such as "C:\T\DATA2" from passing as inside
             ' "C:\T\DATA".
-            Dim basePath As String = System.IO.Path.GetFullPath(baseDir).TrimEnd("\"c) & "\"
+            Dim basePath As String = System.IO.Path.GetFullPath(baseDir).TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
             Dim fullPath As String = System.IO.Path.GetFullPath(System.IO.Path.Combine(baseDir, relativeName))
             Return fullPath.StartsWith(basePath, StringComparison.OrdinalIgnoreCase)
         Catch ex As Exception
@@ -310,7 +310,7 @@ Public Class fDownloading
         UserPassword = EncryptString(UserName, "t2b-UserPw")
         EncPassword = EncryptString(UserName, "t2b-EncPw")
         '----- バックアップ -----
-        Me.BkLocalDirectory = Application.StartupPath.Substring(0, Application.StartupPath.LastIndexOf("\")) & "\DATA"
+        Me.BkLocalDirectory = Application.StartupPath.Substring(0, Application.StartupPath.LastIndexOf(IO.Path.DirectorySeparatorChar)) & "\DATA"
         If System.IO.Directory.Exists(Me.BkLocalDirectory) = False Then
             Me.BkLocalDirectory = "C:\Tansetu2\DATA"
         End If

@@ -282,7 +282,7 @@ Public Class fUploading
                 ' ZIPファイルを作成
                 Dim fzip As New FastZip
                 fzip.Password = EncPassword
-                fzip.CreateZip(BkTempFile, item.LocalDir, False, "\\" & item.Name.Replace("$", "\$").Replace("(", "\(").Replace(")", "\)").Replace("+", "\+").Replace("[", "\[").Replace("^", "\^") & "$", Nothing)
+                fzip.CreateZip(BkTempFile, item.LocalDir, False, "[\\/]" & item.Name.Replace("$", "\$").Replace("(", "\(").Replace(")", "\)").Replace("+", "\+").Replace("[", "\[").Replace("^", "\^") & "$", Nothing)
 
                 ' ZIPファイルを暗号化
                 EncryptFile(BkTempFile, BkTempDirectory & "\" & item.Name, EncPassword)
@@ -424,7 +424,7 @@ Public Class fUploading
         EncPassword = EncryptString(UserName, "t2b-EncPw")
 
         ' バックアップ元ディレクトリの存在チェック
-        BkLocalDirectory = Application.StartupPath.Substring(0, Application.StartupPath.LastIndexOf("\")) & "\DATA"
+        BkLocalDirectory = Application.StartupPath.Substring(0, Application.StartupPath.LastIndexOf(IO.Path.DirectorySeparatorChar)) & "\DATA"
 
         ' バックアップ元ディレクトリが存在しない場合「C:\Tansetu2\DATA」(デフォルト)として処理続行
         If IO.Directory.Exists(BkLocalDirectory) = False Then

@@ -336,11 +336,11 @@ Public Class fUploading
                 ' the label shows the name.
                 Me.CurrentFileSize = 0
                 Me.UpdateProgress(f.Name, f.Length, f.Length, 0)
-                ' The FastZip file filter is a regular expression. Anchoring on "\" and "$" and
+                ' The FastZip file filter is a regular expression. Anchoring on a separator and "$" and
                 ' escaping these characters makes it match this one file name in this directory
                 ' only, without recursion.
                 Compressor.CreateZip(Me.BkTempFile, f.LocalDir, _
-                    False, "\\" & f.Name _
+                    False, "[\\/]" & f.Name _
                     .Replace("$", "\$") _
                     .Replace("(", "\(") _
                     .Replace(")", "\)") _
@@ -551,7 +551,7 @@ Public Class fUploading
 
         ' アプリケーションパスのチェック
         Me.BkLocalDirectory = System.Windows.Forms.Application.StartupPath.Substring(0, _
-                         System.Windows.Forms.Application.StartupPath.LastIndexOf("\")) _
+                         System.Windows.Forms.Application.StartupPath.LastIndexOf(IO.Path.DirectorySeparatorChar)) _
                          & "\DATA"
         If System.IO.Directory.Exists(Me.BkLocalDirectory) = False Then
             Me.BkLocalDirectory = "C:\Tansetu2\DATA"
