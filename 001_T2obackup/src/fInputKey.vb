@@ -2,9 +2,9 @@ Imports Microsoft.Win32
 Public Class fInputKey
 
     Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
-        ' The masked Text keeps its literal dashes even when empty, so they are removed before the
-        ' length test.
-        Dim LicenseKey As String = mtbLicenseKey.Text.Replace("-", "")
+        ' The masked Text keeps its literal dashes and a blank for each empty position, so both are
+        ' removed before the length test.
+        Dim LicenseKey As String = mtbLicenseKey.Text.Replace("-", "").Trim()
         If LicenseKey.Length = 0 Then
             strMsg = "ライセンスキーを入力してください。"
             MessageBox.Show(strMsg, "擔雪Ⅱオンラインバックアップ", MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
