@@ -132,7 +132,7 @@ End Class
 
 Public Class SftpItem
     Public ReadOnly Property Name As String
-    Public ReadOnly Property FullPath As String
+    Friend ReadOnly Property FullPath As String
     Public ReadOnly Property IsDirectory As Boolean
     Public ReadOnly Property IsFile As Boolean
     Public ReadOnly Property Size As Long
