@@ -9,6 +9,8 @@ Module Harness
     Public ReadOnly Upload As Assembly = GetType(T2oupload.fUploading).Assembly
     Public Const User As String = "t2b12345"
     Public Const KeyPath As String = "Software\Norrador\T2obackup"
+    ''' <summary>False in a child run through T2obackup's start, which keeps its forms from Mono's finalizers itself.</summary>
+    Public KeepFormsFromFinalizers As Boolean = True
 
     <STAThread>
     Function Main(ByVal args As String()) As Integer
@@ -18,9 +20,11 @@ Module Harness
             ' (the answered ones are kept from it in Answering).
             AddHandler AppDomain.CurrentDomain.ProcessExit,
                 Sub()
-                    For Each f As Form In Application.OpenForms
-                        GC.SuppressFinalize(f)
-                    Next
+                    If KeepFormsFromFinalizers Then
+                        For Each f As Form In Application.OpenForms
+                            GC.SuppressFinalize(f)
+                        Next
+                    End If
                 End Sub
             Answering(Sub() scenario.Invoke(Nothing, Nothing), "fInputKey")
             Console.WriteLine("END")
@@ -61,7 +65,7 @@ Module Harness
         AddHandler timer.Tick,
             Sub()
                 For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-                    GC.SuppressFinalize(f)
+                    If KeepFormsFromFinalizers Then GC.SuppressFinalize(f)
                     If f.GetType().Name = "MessageBoxForm" Then
                         Dim message As String = If(ModuleField(Backup, "mCommon", "strMsg"), ModuleField(Upload, "mCommon", "strMsg"))
                         SetModuleField(Backup, "mCommon", "strMsg", Nothing)

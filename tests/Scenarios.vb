@@ -22,6 +22,7 @@ Module Scenarios
     End Sub
 
     Private Sub Start(ByVal program As Assembly)
+        KeepFormsFromFinalizers = program IsNot Backup
         program.EntryPoint.Invoke(Nothing, New Object() {New String() {}})
     End Sub
 
