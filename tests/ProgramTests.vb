@@ -4,12 +4,15 @@ Module ProgramTests
     Private Const BadKey As String = "ライセンスキーに問題があります。処理を中止します。"
     Private Const NoKey As String = "ライセンスキーが入力されていません。処理を中止します。"
 
-    ' Job 1: the menu's start moves the old HKLM settings to HKCU, then checks the key.
+    ' Job 1: the menu's start moves the old HKLM settings to HKCU, then checks the key; settings
+    ' already in HKCU are kept.
     Public Sub StartMovesOldSettingsThenChecksKey()
         Dim lines As String() = RunChild("MenuWithOldSettings")
         Check(lines.Contains("MSG " & BadKey), "bad key message: " & String.Join("|", lines))
         Check(lines.Contains("HKCU True " & Scenarios.WrongKey), "moved to HKCU: " & String.Join("|", lines))
         Check(lines.Contains("HKLM False"), "HKLM key removed")
+        lines = RunChild("MenuWithOldAndCurrentSettings")
+        Check(lines.Contains("HKCU False " & Scenarios.WrongKey), "current settings kept: " & String.Join("|", lines))
     End Sub
 
     ' Job 2: an empty and a wrong key are refused with their own messages and nothing is stored.
@@ -59,11 +62,15 @@ Module ProgramTests
         Check(lines.Any(Function(l) l.StartsWith("MENU 無効 ") AndAlso l.Length > "MENU 無効 ".Length), "menu text and error mark: " & String.Join("|", lines))
     End Sub
 
-    ' Job 12: T2oupload ends silently when automatic backup is off.
+    ' Job 12: T2oupload ends silently when automatic backup is off, also with old HKLM settings
+    ' that have it on.
     Public Sub UploaderExitsSilentlyWhenAutoBackupOff()
-        Dim lines As String() = RunChild("UploaderWithAutoBackupOff")
-        Check(Not lines.Any(Function(l) l.StartsWith("MSG ")), "no message: " & String.Join("|", lines))
-        Check(Not lines.Contains("END"), "program ended by itself")
+        For Each scenario As String In {"UploaderWithAutoBackupOff", "UploaderWithOldAndCurrentSettings"}
+            Dim lines As String() = RunChild(scenario)
+            Check(Not lines.Any(Function(l) l.StartsWith("MSG ")), scenario & " no message: " & String.Join("|", lines))
+            Check(Not lines.Contains("END"), scenario & " ended by itself")
+            Check(lines.Contains("HKCU False " & Scenarios.WrongKey), scenario & " setting kept: " & String.Join("|", lines))
+        Next
     End Sub
 
 End Module

@@ -5,6 +5,7 @@
 Module Scenarios
 
     Public Const WrongKey As String = "ABC-DEFGH-JKLMN"
+    Public Const OldKey As String = "OLD-DEFGH-JKLMN"
 
     Private Sub SetRegistry(ByVal root As RegistryKey, ByVal autoBackup As String, ByVal licenseKey As String)
         Registry.CurrentUser.DeleteSubKeyTree(KeyPath, False)
@@ -21,6 +22,14 @@ Module Scenarios
             End Sub
     End Sub
 
+    ''' <summary>Old settings under HKLM beside the current ones, as a user without rights to delete them keeps them.</summary>
+    Private Sub AddOldSettings()
+        Dim key As RegistryKey = Registry.LocalMachine.CreateSubKey(KeyPath)
+        key.SetValue("AutoBackup", "True")
+        key.SetValue("LicenseKey", OldKey)
+        key.Close()
+    End Sub
+
     Private Sub Start(ByVal program As Assembly)
         KeepFormsFromFinalizers = program IsNot Backup
         program.EntryPoint.Invoke(Nothing, New Object() {New String() {}})
@@ -28,6 +37,12 @@ Module Scenarios
 
     Public Sub MenuWithOldSettings()
         SetRegistry(Registry.LocalMachine, "True", WrongKey)
+        Start(Backup)
+    End Sub
+
+    Public Sub MenuWithOldAndCurrentSettings()
+        SetRegistry(Registry.CurrentUser, "False", WrongKey)
+        AddOldSettings()
         Start(Backup)
     End Sub
 
@@ -58,6 +73,12 @@ Module Scenarios
 
     Public Sub UploaderWithAutoBackupOff()
         SetRegistry(Registry.CurrentUser, "False", WrongKey)
+        Start(Upload)
+    End Sub
+
+    Public Sub UploaderWithOldAndCurrentSettings()
+        SetRegistry(Registry.CurrentUser, "False", WrongKey)
+        AddOldSettings()
         Start(Upload)
     End Sub
 

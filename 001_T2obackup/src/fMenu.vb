@@ -34,10 +34,13 @@ Public Class fMenu
             Dim oldAutoBackup = key.GetValue("AutoBackup").ToString
             Dim oldLicenseKey = key.GetValue("LicenseKey").ToString
             key.Close()
-            key = Registry.CurrentUser.CreateSubKey("Software\Norrador\T2obackup")
-            key.SetValue("AutoBackup", oldAutoBackup)
-            key.SetValue("LicenseKey", oldLicenseKey)
-            key.Close()
+            '現在の設定(HKCU)があれば上書きしない（旧キーを削除できない場合も毎回上書きしないため）
+            If Registry.CurrentUser.OpenSubKey("Software\Norrador\T2obackup", False) Is Nothing Then
+                key = Registry.CurrentUser.CreateSubKey("Software\Norrador\T2obackup")
+                key.SetValue("AutoBackup", oldAutoBackup)
+                key.SetValue("LicenseKey", oldLicenseKey)
+                key.Close()
+            End If
             Registry.LocalMachine.DeleteSubKeyTree("Software\Norrador\T2obackup")
         Catch
         End Try

@@ -452,15 +452,18 @@ Public Class fUploading
 
         Try
             ' Moves the settings from HKLM to HKCU, then deletes the HKLM key so this runs only
-            ' once. A missing key or a lack of rights throws and is ignored.
+            ' once. A missing key or a lack of rights throws and is ignored. Settings already in
+            ' HKCU are kept, so an HKLM key that can't be deleted doesn't overwrite them each run.
             Dim T2OReg As RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey("Software\Norrador\T2obackup", False)
             RegAutoBackup = T2OReg.GetValue("AutoBackup").ToString()
             RegLicenseKey = T2OReg.GetValue("LicenseKey").ToString()
             T2OReg.Close()
-            Dim CUT2OReg As RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\Norrador\T2obackup")
-            CUT2OReg.SetValue("AutoBackup", RegAutoBackup)
-            CUT2OReg.SetValue("LicenseKey", RegLicenseKey)
-            CUT2OReg.Close()
+            If My.Computer.Registry.CurrentUser.OpenSubKey("Software\Norrador\T2obackup", False) Is Nothing Then
+                Dim CUT2OReg As RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\Norrador\T2obackup")
+                CUT2OReg.SetValue("AutoBackup", RegAutoBackup)
+                CUT2OReg.SetValue("LicenseKey", RegLicenseKey)
+                CUT2OReg.Close()
+            End If
             My.Computer.Registry.LocalMachine.DeleteSubKeyTree("Software\Norrador\T2obackup")
         Catch ex As Exception
 
