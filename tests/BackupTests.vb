@@ -7,7 +7,7 @@ Module BackupTests
     Private ReadOnly FileTime As New DateTime(2024, 3, 1, 9, 30, 15)
 
     ''' <summary>A DATA folder with files in a subfolder, one of several blocks, at whole-second times.</summary>
-    Private Function NewData() As String
+    Friend Function NewData() As String
         Dim data As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "DATA")
         Directory.CreateDirectory(Path.Combine(data, "サブ"))
         Dim bytes(200000) As Byte
@@ -20,12 +20,17 @@ Module BackupTests
         Return data
     End Function
 
-    ''' <summary>Sets the fields that Load sets after its checks and runs the form's Shown handler.</summary>
-    Private Function RunShown(ByVal form As Form, ByVal local As String, ByVal remote As String) As List(Of String)
+    ''' <summary>
+    ''' Sets the fields that Load sets after its checks and runs the form's Shown handler; onTransfer
+    ''' runs after each block that the connection sends or fetches.
+    ''' </summary>
+    Friend Function RunShown(ByVal form As Form, ByVal local As String, ByVal remote As String, Optional ByVal onTransfer As Action(Of Rebex.Net.Sftp) = Nothing) As List(Of String)
         SetMember(form, "BkLocalDirectory", local)
         SetMember(form, "BkRemoteDirectory", remote)
         SetMember(form, "EncPassword", Password("t2b-EncPw"))
-        SetMember(form, "SftpCon", Connect(form))
+        Dim con As Rebex.Net.Sftp = Connect(form)
+        If onTransfer IsNot Nothing Then AddHandler con.TransferProgress, Sub() onTransfer(con)
+        SetMember(form, "SftpCon", con)
         Dim handler As String = If(TypeOf form Is T2obackup.fDownloading, "fDownLoading_Shown", "fUpLoading_Shown")
         Dim shown As List(Of String) = Answering(Sub() CallMember(form, handler, form, EventArgs.Empty))
         If TypeOf form IsNot T2obackup.fDownloading Then
@@ -52,11 +57,17 @@ Module BackupTests
         Next
     End Sub
 
-    ''' <summary>fDownloading's restore of one backup folder into a DATA folder holding other files.</summary>
-    Private Function Restore(ByVal backup As String) As String
+    ''' <summary>A DATA folder holding one small file, old.dat.</summary>
+    Private Function OldData() As String
         Dim data As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "DATA")
         Directory.CreateDirectory(data)
         File.WriteAllText(Path.Combine(data, "old.dat"), "old")
+        Return data
+    End Function
+
+    ''' <summary>fDownloading's restore of one backup folder into a DATA folder holding other files, or into none.</summary>
+    Private Function Restore(ByVal backup As String, Optional ByVal dataExists As Boolean = True) As String
+        Dim data As String = If(dataExists, OldData(), Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "DATA"))
         Using form As New T2obackup.fDownloading()
             Dim shown As List(Of String) = RunShown(form, data, backup)
             Check(shown.Count = 0, "no message: " & String.Join("|", shown))
@@ -65,7 +76,8 @@ Module BackupTests
         Return data
     End Function
 
-    ' Jobs 6 and 9: a manual backup is stored as manual-01 and restored to identical files.
+    ' Jobs 6 and 9: a manual backup is stored as manual-01 and restored to identical files, also
+    ' where no DATA folder is left.
     Public Sub ManualBackupIsRestoredToIdenticalFiles()
         Dim remote As String = NewAccount()
         Dim data As String = NewData()
@@ -79,6 +91,7 @@ Module BackupTests
         Check(Date.Parse(File.ReadAllText(remote & "/manual-01/info")) > Now.AddMinutes(-5), "info written")
         Check(Not Directory.GetFiles(remote, "*.filepart", SearchOption.AllDirectories).Any(), "no .filepart left")
         CheckSameFiles(data, Restore(remote & "/manual-01"))
+        CheckSameFiles(data, Restore(remote & "/manual-01", False))
     End Sub
 
     ' Job 6: each manual backup becomes manual-01, older ones move up, and five are kept.
@@ -165,12 +178,18 @@ Module BackupTests
         Check(Directory.Exists(data), "DATA kept")
     End Sub
 
-    ' Job 9: a DATA file in use stops the restore before it connects. Load is called itself: under
-    ' Mono a modal form closed in Load is still shown, unlike on Windows.
-    Public Sub RestoreStopsWhenDataFileInUse()
+    ' Jobs 6 and 9: a DATA file in use stops the manual backup and the restore before they connect,
+    ' with only their message. Load is called itself: under Mono a modal form closed in Load is still
+    ' shown, unlike on Windows.
+    Public Sub DataFileInUseStopsBackupAndRestore()
         Dim data As String = Path.Combine(Path.GetDirectoryName(Application.StartupPath), "DATA")
         Directory.CreateDirectory(data)
         Using held As New FileStream(Path.Combine(data, "held.dat"), FileMode.Create, FileAccess.ReadWrite, FileShare.None)
+            Using form As New T2obackup.fUploading()
+                Dim shown As List(Of String) = Answering(Sub() CallMember(form, "fUpLoading_Load", form, EventArgs.Empty))
+                Check(shown.SequenceEqual({"バックアップ対象に使用中のファイルがあるのでバックアップ処理を中止します。"}), "backup: " & String.Join("|", shown))
+                Check(form.DialogResult = DialogResult.Cancel, "backup cancelled")
+            End Using
             Using form As New T2obackup.fDownloading()
                 Dim shown As List(Of String) = Answering(Sub() CallMember(form, "fDownLoading_Load", form, EventArgs.Empty))
                 Check(shown.SequenceEqual({"リストア対象に使用中のファイルがあります。リストア処理を中止します。"}), "in use: " & String.Join("|", shown))
@@ -180,24 +199,59 @@ Module BackupTests
         Directory.Delete(data, True)
     End Sub
 
-    ' A transfer cut by Cancel's Disconnect ends in the silent Exit Sub, leaving no info.
-    Public Sub TransferCutByDisconnectEndsSilently()
+    ' Jobs 6 and 9: Cancel during a transfer, or while unchanged files are skipped, ends the manual
+    ' backup silently and unfinished; Cancel clicked while a restore extracts its last file keeps DATA.
+    Public Sub CancelLeavesWorkUnfinished()
         Dim remote As String = NewAccount()
+        Dim data As String = NewData()
         Using form As New T2obackup.fUploading()
-            SetMember(form, "SftpCon", Connect(form))
-            Dim con As Rebex.Net.Sftp = GetMember(form, "SftpCon")
-            AddHandler con.TransferProgress, Sub() CallMember(form, "btnCancel_Click", form, EventArgs.Empty)
-            Dim shown As List(Of String) = Answering(
-                Sub()
-                    SetMember(form, "BkLocalDirectory", NewData())
-                    SetMember(form, "BkRemoteDirectory", remote)
-                    SetMember(form, "EncPassword", Password("t2b-EncPw"))
-                    CallMember(form, "fUpLoading_Shown", form, EventArgs.Empty)
-                End Sub)
+            Dim shown As List(Of String) = RunShown(form, data, remote, Sub(con) CallMember(form, "btnCancel_Click", form, EventArgs.Empty))
             Check(shown.Count = 0, "no message: " & String.Join("|", shown))
             Check(form.DialogResult = DialogResult.Cancel, "cancelled")
         End Using
         Check(Not File.Exists(remote & "/manual-00/info") AndAlso Not Directory.Exists(remote & "/manual-01"), "backup not finished")
+        ' A finished backup left as manual-00: every file is unchanged, so the loop only skips.
+        Using form As New T2obackup.fUploading()
+            RunShown(form, data, remote)
+        End Using
+        Directory.Move(remote & "/manual-01", remote & "/manual-00")
+        Using form As New T2obackup.fUploading()
+            AddHandler CType(GetMember(form, "Label2"), Label).TextChanged,
+                Sub() If form.DialogResult <> DialogResult.Cancel Then CallMember(form, "btnCancel_Click", form, EventArgs.Empty)
+            Dim shown As List(Of String) = RunShown(form, data, remote)
+            Check(shown.Count = 0 AndAlso form.DialogResult = DialogResult.Cancel, "skipping cancelled: " & String.Join("|", shown))
+        End Using
+        Check(File.Exists(remote & "/manual-00/info") AndAlso Not Directory.Exists(remote & "/manual-01"), "skipping not finished")
+        Using form As New T2obackup.fUploading()
+            RunShown(form, OldData(), remote)
+        End Using
+        Using form As New T2obackup.fDownloading()
+            ' The click is queued during the only file's transfer and handled once it is extracted
+            ' (BeginInvoke needs the form's window).
+            Dim window As IntPtr = form.Handle
+            RunShown(form, data, remote & "/manual-01", Sub(con) form.BeginInvoke(New Action(Sub() CallMember(form, "btnCancel_Click", form, EventArgs.Empty))))
+            Check(form.DialogResult = DialogResult.Cancel, "restore cancelled")
+        End Using
+        Check(File.Exists(Path.Combine(data, "a(1)+.dat")) AndAlso Not File.Exists(Path.Combine(data, "old.dat")), "DATA kept")
+    End Sub
+
+    ' Jobs 9 and 12: a connection lost during a transfer, with no Cancel, stops the restore and the
+    ' automatic backup with their messages; T2oupload then ends.
+    Public Sub LostConnectionIsReported()
+        Dim remote As String = NewAccount()
+        Using form As New T2obackup.fUploading()
+            RunShown(form, NewData(), remote)
+        End Using
+        Dim data As String = OldData()
+        Using form As New T2obackup.fDownloading()
+            Dim shown As List(Of String) = RunShown(form, data, remote & "/manual-01", Sub(con) con.Disconnect())
+            Check(shown.Count = 1 AndAlso shown(0).StartsWith("ファイルのダウンロードに失敗しました。処理を中止します。"), "restore: " & String.Join("|", shown))
+            Check(form.DialogResult = DialogResult.Cancel, "restore cancelled")
+        End Using
+        Check(File.Exists(Path.Combine(data, "old.dat")), "DATA kept")
+        Dim lines As String() = RunChild("UploaderLosesConnection")
+        Check(lines.Contains("MSG ファイルのアップロードに失敗しました。処理を中止します。"), "upload: " & String.Join("|", lines))
+        Check(Not lines.Contains("END"), "T2oupload ended")
     End Sub
 
 End Module

@@ -83,6 +83,17 @@ Module Scenarios
     End Sub
 
     ''' <summary>
+    ''' T2oupload's backup, its window made so that Close ends the process as it does once shown, with
+    ''' the connection lost during the first transfer.
+    ''' </summary>
+    Public Sub UploaderLosesConnection()
+        Dim form As New T2oupload.fUploading()
+        GC.SuppressFinalize(form)
+        Dim window As IntPtr = form.Handle
+        BackupTests.RunShown(form, BackupTests.NewData(), NewAccount(), Sub(con) con.Disconnect())
+    End Sub
+
+    ''' <summary>
     ''' fAutoBackup as the menu opens it; unchecking and closing it shows the menu again, whose Load
     ''' then asks for the missing key (closed: the program ends).
     ''' </summary>

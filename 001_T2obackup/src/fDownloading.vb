@@ -228,9 +228,10 @@ Public Class fDownloading
                 ' Every file lands in the temp folder under its bare name, so it must be decrypted
                 ' before the next download reuses that name.
                 SftpCon.GetFile(oFList.RemoteDir & "/" & oFList.Name, BkTempDirectory & "\" & oFList.Name)
-            Catch ioe As InvalidOperationException
+            Catch ioe As InvalidOperationException When Me.DialogResult = Windows.Forms.DialogResult.Cancel
+                ' Only a run cancelled by btnCancel ends here silently; any other failure is reported below.
                 Exit Sub
-            Catch se As SftpException
+            Catch se As SftpException When Me.DialogResult = Windows.Forms.DialogResult.Cancel
                 Exit Sub
             Catch ex As Exception
                 strMsg = "ファイルのダウンロードに失敗しました。処理を中止します。" & System.Environment.NewLine &
@@ -268,11 +269,17 @@ Public Class fDownloading
             ' Adds to the finished-bytes part of the progress numerator.
             BkLocalFileSize += oFList.Length
             System.Windows.Forms.Application.DoEvents()
+            ' btnCancel handled here, as when clicked while the last file was extracted, must not go on
+            ' to replace DATA.
+            If Me.DialogResult = Windows.Forms.DialogResult.Cancel Then Exit Sub
         Next
+        System.IO.File.Delete(BkTempFile)
         '----- プログレスバーの分母を変更 -----
         pbar.Maximum = 1
         '---------- データディレクトリを入れ替える ----------
-        My.Computer.FileSystem.DeleteDirectory(BkLocalDirectory, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+        If System.IO.Directory.Exists(BkLocalDirectory) Then
+            My.Computer.FileSystem.DeleteDirectory(BkLocalDirectory, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+        End If
         ' The old folder is sent to the Recycle Bin first, so if this copy fails it can only be
         ' recovered from there.
         My.Computer.FileSystem.CopyDirectory(BkTempDirectory & "\DATA", BkLocalDirectory)

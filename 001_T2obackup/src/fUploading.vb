@@ -298,11 +298,11 @@ Public Class fUploading
 
                     SftpCon.PutFile(BkTempDirectory & "\" & item.Name, item.RemoteDir & "/" & item.Name & ".filepart")
                     SftpCon.SetFileDateTime(item.RemoteDir & "/" & item.Name & ".filepart", item.LastWriteTime)
-                Catch ex As System.InvalidOperationException
+                Catch ex As System.InvalidOperationException When DialogResult = Windows.Forms.DialogResult.Cancel
                     ' コネクションがクローズ状態でない場合に発生する
                     Exit Sub
-                Catch ex As Rebex.Net.SftpException
-                    ' ファイル転送中に不意にコネクションがクローズされた場合に発生する（インターネット接続が切断された場合など）
+                Catch ex As Rebex.Net.SftpException When DialogResult = Windows.Forms.DialogResult.Cancel
+                    ' 中止ボタンでコネクションがクローズされた場合のみ、ここで終了する（インターネット接続の切断などは下で報告する）
                     Exit Sub
                 Catch ex As Exception
                     strMsg = "ファイルのアップロードに失敗しました。処理を中止します。" & Environment.NewLine & Environment.NewLine & "エラー内容：" & ex.Message
@@ -328,7 +328,10 @@ Public Class fUploading
                 BkRemoteFileSize += item.Length
                 Application.DoEvents()
             End If
+            ' 中止ボタンでコネクションが切断された場合は終了する
+            If DialogResult = Windows.Forms.DialogResult.Cancel Then Exit Sub
         Next
+        IO.File.Delete(BkTempFile)
 
         pbar.Maximum = 1
         ' infoファイルを削除
@@ -437,6 +440,7 @@ Public Class fUploading
             MessageBox.Show(strMsg, "擔雪Ⅱオンラインバックアップ：バックアップ処理の中止", MessageBoxButtons.OK, MessageBoxIcon.Error)
             DialogResult = Windows.Forms.DialogResult.Cancel
             Me.Close()
+            Exit Sub
         End If
 
         Label2.Text = "バックアップサーバーに接続しています..."

@@ -365,9 +365,10 @@ Public Class fUploading
                     ' GetBKLocalFileList and sftpDeleteItems detect changes by comparing these.
                     SftpCon.SetFileDateTime(f.RemoteDir & "/" & f.Name & ".filepart", _
                                            f.LastWriteTime)
-                Catch ex2 As InvalidOperationException
+                Catch ex2 As InvalidOperationException When Me.DialogResult = DialogResult.Cancel
+                    ' Only a cancelled run ends here silently; any other failure is reported below.
                     Exit Sub
-                Catch ex3 As Rebex.Net.SftpException
+                Catch ex3 As Rebex.Net.SftpException When Me.DialogResult = DialogResult.Cancel
                     Exit Sub
                 Catch ex As Exception
                     strMsg = "ファイルのアップロードに失敗しました。処理を中止します。" _
