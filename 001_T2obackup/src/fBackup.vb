@@ -26,6 +26,7 @@ Public Class fBackup
         Else
             sftpGetVal = ""
         End If
+        System.IO.File.Delete(f)
     End Function
 
     ''' <summary>

@@ -15,7 +15,7 @@ Public Class fDownloading
     Private BkTempDirectory As String = System.IO.Path.GetTempPath().Substring(0, System.IO.Path.GetTempPath().Length - 1)
     ''' <summary>
     ''' One temp file is created at construction and reused: each downloaded file is decrypted into
-    ''' it, overwriting the previous one.
+    ''' it, overwriting the previous one. It is deleted after the last file.
     ''' </summary>
     Private BkTempFile As String = System.IO.Path.GetTempFileName
     Private Structure FileList
@@ -245,6 +245,7 @@ Public Class fDownloading
             End Try
             '----- ファイルの復号化 -----
             DecryptFile(BkTempDirectory & "\" & oFList.Name, BkTempFile, EncPassword)
+            System.IO.File.Delete(BkTempDirectory & "\" & oFList.Name)
             '---------- ローカルディレクトリを作成 ----------
             MkDir(oFList.LocalDir)
             '----- 一時ファイルの展開 -----

@@ -18,6 +18,7 @@ Public Class fMenu
         Else
             val = ""
         End If
+        File.Delete(localpath)
 
         Return val
     End Function

@@ -33,6 +33,7 @@ Public Class fRestore
         Else
             strVal = ""
         End If
+        File.Delete(tmpFileName)
 
         Return strVal
     End Function

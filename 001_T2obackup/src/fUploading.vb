@@ -46,6 +46,7 @@ Public Class fUploading
         Else
             val = ""
         End If
+        IO.File.Delete(tmpFileName)
 
         Return val
 
@@ -312,6 +313,7 @@ Public Class fUploading
                     Me.Close()
                     Exit Sub
                 End Try
+                IO.File.Delete(BkTempDirectory & "\" & item.Name)
 
                 BkRemoteFileCount += 1
                 BkRemoteFileSize += item.Length

@@ -76,6 +76,7 @@ Public Class fUploading
         Else
             sftpGetVal = ""
         End If
+        System.IO.File.Delete(TmpFile)
     End Function
 
 
@@ -383,6 +384,7 @@ Public Class fUploading
                     Me.Close()
                     Exit Sub
                 End Try
+                System.IO.File.Delete(Me.BkTempDirectory & "\" & f.Name)
                 Me.BkRemoteFileCount += 1
                 Me.BkRemoteFileSize += f.Length
                 System.Windows.Forms.Application.DoEvents()
@@ -397,6 +399,7 @@ Public Class fUploading
             End If
         Next
 
+        System.IO.File.Delete(Me.BkTempFile)
         ' ProgressBar を完了状態にします
         Me.pbar.Maximum = 1
 
