@@ -33,16 +33,16 @@ Public Class fAutoBackup
         RegKey.SetValue("AutoBackup", chkAutoBackup.Checked.ToString)
         RegKey.Close()
 
-        Dim pfMode As fMenu = Me.Owner
+        Dim pfMenu As fMenu = Me.Owner
         '親ウィンドウに表示設定
         If chkAutoBackup.Checked = True Then
-            pfMode.tbxAutoBackup.Text = "有効"
-            pfMode.lblBackupInfo.Visible = False
-            pfMode.ErrorProvider1.Clear()
+            pfMenu.tbxAutoBackup.Text = "有効"
+            pfMenu.lblBackupInfo.Visible = False
+            pfMenu.ErrorProvider1.Clear()
         Else
-            pfMode.tbxAutoBackup.Text = "無効"
-            pfMode.lblBackupInfo.Visible = True
-            pfMode.ErrorProvider1.SetError(pfMode.tbxAutoBackup, pfMode.lblBackupInfo.Text)
+            pfMenu.tbxAutoBackup.Text = "無効"
+            pfMenu.lblBackupInfo.Visible = True
+            pfMenu.ErrorProvider1.SetError(pfMenu.tbxAutoBackup, pfMenu.lblBackupInfo.Text)
         End If
 
         ' The menu reappears wherever the dialog was moved.

@@ -163,19 +163,19 @@ Public Class fBackup
             ' Hidden during upload; OK closes this dialog and FormClosed shows the owner again,
             ' while Cancel shows this dialog again.
             Me.Hide()
-            Dim fBackup As New fUploading
+            Dim fUploading As New fUploading
 
-            Select Case fBackup.ShowDialog(Me)
+            Select Case fUploading.ShowDialog(Me)
                 Case DialogResult.OK
                     strMsg = "データファイルのバックアップを完了しました。"
                     MessageBox.Show(strMsg, "確認", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    fBackup.Dispose()
+                    fUploading.Dispose()
                     Me.Close()
 
                 Case DialogResult.Cancel
                     strMsg = "データファイルのバックアップを中止しました。"
                     MessageBox.Show(strMsg, "確認", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    fBackup.Dispose()
+                    fUploading.Dispose()
                     Me.Show()
                     Me.Refresh()
 

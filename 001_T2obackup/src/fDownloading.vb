@@ -173,8 +173,8 @@ Public Class fDownloading
             Next
             '----- チェック：ディレクトリ -----
             Dim DirInfos As System.IO.DirectoryInfo() = DirInfo.GetDirectories()
-            For Each FileInfo As System.IO.DirectoryInfo In DirInfos
-                If CheckBKLocalFileUsing(path & "\" & FileInfo.Name) = True Then
+            For Each SubDirInfo As System.IO.DirectoryInfo In DirInfos
+                If CheckBKLocalFileUsing(path & "\" & SubDirInfo.Name) = True Then
                     Return True
                 End If
             Next

@@ -404,7 +404,7 @@ Public Class fUploading
     ' Load
     Private Sub fUpLoading_Load(sender As Object, e As EventArgs) Handles Me.Load
 
-        Dim strTempPath As String
+        Dim strSizeLimit As String
 
         ' 初期画面
         Label2.Text = ""
@@ -464,17 +464,17 @@ Public Class fUploading
         End Try
 
         ' サーバー上のバックアップ容量制限値を取得
-        strTempPath = sftpGetVal(BkRemoteDirectory & "/sizelimit")
+        strSizeLimit = sftpGetVal(BkRemoteDirectory & "/sizelimit")
         ' ファイルが存在しない場合はデフォルトとして「100」を設定
-        If strTempPath.Length = 0 Then
-            strTempPath = 100         ' バックアップの保持上限サイズ（デフォルト：100MB）
+        If strSizeLimit.Length = 0 Then
+            strSizeLimit = 100         ' バックアップの保持上限サイズ（デフォルト：100MB）
         End If
 
         ' バックアップサイズチェック
-        If GetDirectorySize(BkLocalDirectory) / 1024 / 1024 > Integer.Parse(strTempPath) Then
+        If GetDirectorySize(BkLocalDirectory) / 1024 / 1024 > Integer.Parse(strSizeLimit) Then
             strMsg = String.Format("バックアップ対象のファイルサイズが制限値（ {0:#,##0} MB ）を越えているのでバックアップ処理を中止します。" & Environment.NewLine & _
                                    Environment.NewLine & _
-                                   "制限値の変更や対処方法については、擔雪サポート係までお問い合わせください。", Integer.Parse(strTempPath))
+                                   "制限値の変更や対処方法については、擔雪サポート係までお問い合わせください。", Integer.Parse(strSizeLimit))
             MessageBox.Show(strMsg, "擔雪Ⅱオンラインバックアップ：バックアップ処理の中止", MessageBoxButtons.OK, MessageBoxIcon.Error)
             DialogResult = Windows.Forms.DialogResult.Cancel
             Me.Close()
