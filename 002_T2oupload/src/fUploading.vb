@@ -153,11 +153,11 @@ Public Class fUploading
                                    ByVal remoteDirectory As String)
         If System.IO.Directory.Exists(localDirectory) Then
             Dim fl As FileList
-            Dim fls As SftpItemCollection
+            Dim remoteItems As SftpItemCollection
             If SftpCon.DirectoryExists(remoteDirectory) Then
-                fls = SftpCon.GetList(remoteDirectory)
+                remoteItems = SftpCon.GetList(remoteDirectory)
             Else
-                fls = Nothing
+                remoteItems = Nothing
             End If
             Dim di As System.IO.DirectoryInfo = _
                 New System.IO.DirectoryInfo(localDirectory)
@@ -170,11 +170,11 @@ Public Class fUploading
                 ' Defaults to upload. Only an existing remote file with the same timestamp text
                 ' clears it.
                 fl.BkFlg = True
-                If fls IsNot Nothing AndAlso fls.GetFiles(fi.Name).Length > 0 Then
+                If remoteItems IsNot Nothing AndAlso remoteItems.GetFiles(fi.Name).Length > 0 Then
                     Dim lt As DateTime = _
                         System.IO.File.GetLastWriteTime(localDirectory & "\" & fi.Name)
                     Dim rt As DateTime = _
-                        fls(remoteDirectory & "/" & fi.Name).Modified
+                        remoteItems(remoteDirectory & "/" & fi.Name).Modified
                     ' Timestamps are compared as default ToString text, so differences below that
                     ' text's precision count as equal.
                     If lt.ToString = rt.ToString Then
@@ -202,31 +202,31 @@ Public Class fUploading
                                      ByVal remoteDirectory As String) As Boolean
         ' Subdirectories are processed first so they are emptied before RemoveDirectory is tried
         ' on them.
-        Dim ll As SftpItemCollection = SftpCon.GetList(remoteDirectory)
-        Dim l As SftpItem
-        For Each l In ll
-            If l.IsDirectory Then
-                sftpDeleteItems(localDirectory & "\" & l.Name, _
-                                remoteDirectory & "/" & l.Name)
+        Dim remoteItems As SftpItemCollection = SftpCon.GetList(remoteDirectory)
+        Dim remoteItem As SftpItem
+        For Each remoteItem In remoteItems
+            If remoteItem.IsDirectory Then
+                sftpDeleteItems(localDirectory & "\" & remoteItem.Name, _
+                                remoteDirectory & "/" & remoteItem.Name)
             End If
         Next
-        For Each l In ll
-            If l.IsDirectory Then
-                If System.IO.Directory.Exists(localDirectory & "\" & l.Name) = False Then
-                    SftpCon.RemoveDirectory(remoteDirectory & "/" & l.Name)
+        For Each remoteItem In remoteItems
+            If remoteItem.IsDirectory Then
+                If System.IO.Directory.Exists(localDirectory & "\" & remoteItem.Name) = False Then
+                    SftpCon.RemoveDirectory(remoteDirectory & "/" & remoteItem.Name)
                 End If
             Else
                 ' Removes remote files with no local counterpart or a different timestamp.
                 ' Leftover ".filepart" files also go here, since no local file has that name.
-                If System.IO.File.Exists(localDirectory & "\" & l.Name) = False Then
-                    SftpCon.DeleteFile(remoteDirectory & "/" & l.Name)
+                If System.IO.File.Exists(localDirectory & "\" & remoteItem.Name) = False Then
+                    SftpCon.DeleteFile(remoteDirectory & "/" & remoteItem.Name)
                 Else
                     Dim lt As DateTime = _
-                        System.IO.File.GetLastWriteTime(localDirectory & "\" & l.Name)
+                        System.IO.File.GetLastWriteTime(localDirectory & "\" & remoteItem.Name)
                     Dim rt As DateTime = _
-                        l.Modified
+                        remoteItem.Modified
                     If lt.ToString <> rt.ToString Then
-                        SftpCon.DeleteFile(remoteDirectory & "/" & l.Name)
+                        SftpCon.DeleteFile(remoteDirectory & "/" & remoteItem.Name)
                     End If
                 End If
             End If
