@@ -76,7 +76,7 @@ Module BackupTests
         Return data
     End Function
 
-    ' Jobs 6 and 9: a manual backup is stored as manual-01 and restored to identical files, also
+    ' A manual backup is stored as manual-01 and restored to identical files, also
     ' where no DATA folder is left.
     Public Sub ManualBackupIsRestoredToIdenticalFiles()
         Dim remote As String = NewAccount()
@@ -94,7 +94,7 @@ Module BackupTests
         CheckSameFiles(data, Restore(remote & "/manual-01", False))
     End Sub
 
-    ' Job 6: each manual backup becomes manual-01, older ones move up, and five are kept.
+    ' Each manual backup becomes manual-01, older ones move up, and five are kept.
     Public Sub ManualBackupsAreRenumberedAndFiveKept()
         Dim remote As String = NewAccount()
         Dim data As String = NewData()
@@ -111,7 +111,7 @@ Module BackupTests
         Check(File.ReadAllText(Path.Combine(Restore(remote & "/manual-05"), "run.txt")) = "2", "the oldest dropped")
     End Sub
 
-    ' Job 12: the automatic backup goes to 0000-00-00, skips unchanged files, removes deleted ones,
+    ' The automatic backup goes to 0000-00-00, skips unchanged files, removes deleted ones,
     ' and is restored to identical files.
     Public Sub AutomaticBackupSkipsUnchangedAndRemovesDeleted()
         Dim remote As String = NewAccount()
@@ -137,7 +137,7 @@ Module BackupTests
         CheckSameFiles(data, Restore(remote & "/0000-00-00"))
     End Sub
 
-    ' Job 7: the chosen folder goes with all its content; nothing chosen gives a message.
+    ' The chosen folder goes with all its content; nothing chosen gives a message.
     Public Sub DeleteRemovesChosenFolder()
         Dim remote As String = NewAccount()
         Dim data As String = NewData()
@@ -155,7 +155,7 @@ Module BackupTests
         Check(Not Directory.Exists(remote & "/manual-02") AndAlso Directory.Exists(remote & "/manual-01"), "only the chosen folder removed")
     End Sub
 
-    ' Job 9: an archive entry that leaves the target is refused before anything is written.
+    ' An archive entry that leaves the target is refused before anything is written.
     Public Sub RestoreRefusesEntryOutsideTarget()
         Dim remote As String = NewAccount()
         Dim zip As String = Path.GetTempFileName()
@@ -178,7 +178,7 @@ Module BackupTests
         Check(Directory.Exists(data), "DATA kept")
     End Sub
 
-    ' Jobs 6 and 9: a DATA file in use stops the manual backup and the restore before they connect,
+    ' A DATA file in use stops the manual backup and the restore before they connect,
     ' with only their message. Load is called itself: under Mono a modal form closed in Load is still
     ' shown, unlike on Windows.
     Public Sub DataFileInUseStopsBackupAndRestore()
@@ -199,7 +199,7 @@ Module BackupTests
         Directory.Delete(data, True)
     End Sub
 
-    ' Jobs 6 and 9: Cancel during a transfer, or while unchanged files are skipped, ends the manual
+    ' Cancel during a transfer, or while unchanged files are skipped, ends the manual
     ' backup silently and unfinished; Cancel clicked while a restore extracts its last file keeps DATA.
     Public Sub CancelLeavesWorkUnfinished()
         Dim remote As String = NewAccount()
@@ -235,7 +235,7 @@ Module BackupTests
         Check(File.Exists(Path.Combine(data, "a(1)+.dat")) AndAlso Not File.Exists(Path.Combine(data, "old.dat")), "DATA kept")
     End Sub
 
-    ' Jobs 9 and 12: a connection lost during a transfer, with no Cancel, stops the restore and the
+    ' A connection lost during a transfer, with no Cancel, stops the restore and the
     ' automatic backup with their messages; T2oupload then ends.
     Public Sub LostConnectionIsReported()
         Dim remote As String = NewAccount()

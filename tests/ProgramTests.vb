@@ -4,7 +4,7 @@ Module ProgramTests
     Private Const BadKey As String = "ライセンスキーに問題があります。処理を中止します。"
     Private Const NoKey As String = "ライセンスキーが入力されていません。処理を中止します。"
 
-    ' Job 1: the menu's start moves the old HKLM settings to HKCU, then checks the key; settings
+    ' The menu's start moves the old HKLM settings to HKCU, then checks the key; settings
     ' already in HKCU are kept.
     Public Sub StartMovesOldSettingsThenChecksKey()
         Dim lines As String() = RunChild("MenuWithOldSettings")
@@ -15,7 +15,7 @@ Module ProgramTests
         Check(lines.Contains("HKCU False " & Scenarios.WrongKey), "current settings kept: " & String.Join("|", lines))
     End Sub
 
-    ' Job 2: an empty and a wrong key are refused with their own messages and nothing is stored.
+    ' An empty and a wrong key are refused with their own messages and nothing is stored.
     Public Sub InputKeyRefusesEmptyAndWrongKeys()
         Registry.CurrentUser.DeleteSubKeyTree(KeyPath, False)
         Using dialog As New T2obackup.fInputKey()
@@ -34,7 +34,7 @@ Module ProgramTests
         Check(Registry.CurrentUser.OpenSubKey(KeyPath) Is Nothing, "nothing stored")
     End Sub
 
-    ' Job 2: Cancel on the key dialog ends the program without storing anything.
+    ' Cancel on the key dialog ends the program without storing anything.
     Public Sub InputKeyCancelEndsProgram()
         Dim lines As String() = RunChild("MenuWithoutKey")
         Check(lines.Contains("FORM fInputKey"), "key dialog shown")
@@ -43,7 +43,7 @@ Module ProgramTests
         Check(lines.Contains("HKCU True "), "no key stored: " & String.Join("|", lines))
     End Sub
 
-    ' Job 3: each form's missing or bad key ends the program with its message.
+    ' Each form's missing or bad key ends the program with its message.
     Public Sub LicenceChecksEndWithTheirMessages()
         For Each run As String() In {
                 New String() {"BackupWithWrongKey", BadKey}, New String() {"RestoreWithoutKey", NoKey},
@@ -54,7 +54,7 @@ Module ProgramTests
         Next
     End Sub
 
-    ' Job 4: the box shows the stored value; closing saves it and updates the menu.
+    ' The box shows the stored value; closing saves it and updates the menu.
     Public Sub AutoBackupSettingIsShownAndSaved()
         Dim lines As String() = RunChild("AutoBackupTurnedOff")
         Check(lines.Contains("CHECKED True"), "stored value shown")
@@ -62,7 +62,7 @@ Module ProgramTests
         Check(lines.Any(Function(l) l.StartsWith("MENU 無効 ") AndAlso l.Length > "MENU 無効 ".Length), "menu text and error mark: " & String.Join("|", lines))
     End Sub
 
-    ' Job 12: T2oupload ends silently when automatic backup is off, also with old HKLM settings
+    ' T2oupload ends silently when automatic backup is off, also with old HKLM settings
     ' that have it on.
     Public Sub UploaderExitsSilentlyWhenAutoBackupOff()
         For Each scenario As String In {"UploaderWithAutoBackupOff", "UploaderWithOldAndCurrentSettings"}
